@@ -20,8 +20,8 @@ Public Class CustomLogic
         If getRowItem(row, "中古車保証コード") <> "" Then
             ' The quotes make the formula a string literal.
             rpt.DataDefinition.FormulaFields("販売諸費用名称13").Text = """" & getRowItem(row, "中古車保証名称") & """"
-            ' Value 1 picks the tax-included amount.
-            If CDbl(getRowItem(row, "諸費用_販売価格_課税区分")) = 1 Then
+            ' Value 1 picks the tax-included amount; a blank or missing value picks the tax-excluded one.
+            If getRowItem(row, "諸費用_販売価格_課税区分") <> "" AndAlso CDbl(getRowItem(row, "諸費用_販売価格_課税区分")) = 1 Then
                 rpt.DataDefinition.FormulaFields("販売諸費用金額13").Text = getRowItem(row, "中古車保証_金額_税込")
             Else
                 rpt.DataDefinition.FormulaFields("販売諸費用金額13").Text = getRowItem(row, "中古車保証_金額_税抜")

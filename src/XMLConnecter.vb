@@ -18,9 +18,10 @@ Public Class XMLConnecter
        Public Shared Function LoadParam(ByVal XMLFileName As String) As DataSet
            Dim lret As New DataSet
            Try
-               Dim sr As New StreamReader(XMLFileName, Encoding.UTF8)
-               lret.ReadXml(sr)
-               sr.Close()
+               Using sr As New StreamReader(XMLFileName, Encoding.UTF8)
+                   lret.ReadXml(sr)
+                   sr.Close()
+               End Using
            Catch ex As Exception
                Throw ex
            End Try
@@ -74,7 +75,7 @@ Public Class XMLConnecter
 			Try
 				xml.Save(EXPERT)
 			Catch ex As Exception
-
+				Throw
 			End Try
 		Catch ex As Exception
 			Throw ex

@@ -133,6 +133,7 @@ Public Class frmReportsView
         'レポートソースが空の時は配色情報を登録しない（プレビュー前に「プリンタ設定」を押した時対策）
         If confForm.bChange AndAlso IsNothing(Me.crvPreview.ReportSource) = False Then
             '設定を反映するため起動中のレポートを閉じる
+            Me.crvPreview.ReportSource.Close()
             Me.crvPreview.ReportSource = Nothing
         End If
 
@@ -240,6 +241,7 @@ Public Class frmReportsView
             System.GC.Collect()
 
             ' prepares the report viewer to display the specified report and data
+            If Not IsNothing(crvPreview.ReportSource) Then crvPreview.ReportSource.Close()
             crvPreview.ReportSource = rpt
             crvPreview.Zoom(2)
 
@@ -265,7 +267,7 @@ Public Class frmReportsView
         Dim sNum As String = ""
 
         ' All digits are joined regardless of what separates them, so "12" gives 12 and "1-2" also
-        ' gives 12. A year value is not multiplied by 12. A DBNull cell fails the string
+        ' gives 12. A value in years ("年") is multiplied by 12. A DBNull cell fails the string
         ' conversion, and LoadPreview's catch reports it.
         For nLoop As Integer = 0 To pVal.Length - 1
             If IsNumeric(pVal.Substring(nLoop, 1)) Then
@@ -276,6 +278,7 @@ Public Class frmReportsView
         If IsNumeric(sNum) Then
             ' A digit run beyond the Integer range passes IsNumeric but overflows here.
             nRet = CType(sNum, Integer)
+            If pVal.Contains("年") Then nRet = nRet * 12
         End If
 
         Return nRet
@@ -377,6 +380,9 @@ Public Class frmReportsView
             dlgPrint.Dispose()
         Catch ex As Exception
             MsgBox(ex.Message)
+        Finally
+            rpt.Close()
+            frmPrint.Dispose()
         End Try
     End Sub
 

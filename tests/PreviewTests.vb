@@ -11,7 +11,7 @@ Public Class PreviewTests
 
     <Fact>
     Public Sub TypeRTakesMonthCountsAndShowsTaxIncludedWarranty()
-        Dim session As New User("PDF", "R", User.Order())
+        Dim session As New User("PDF", "R", User.Order("25ヶ月", "2年"))
         Dim text As String = Shown(session.Run())
         Assert.Empty(session.Messages)
         Assert.StartsWith("rptCYUMONview.rpt", text)
@@ -19,7 +19,7 @@ Public Class PreviewTests
         Assert.Contains("販売諸費用金額13: 22000", text)
         Assert.Contains("新帳票: 0", text)
         Assert.Contains("税金_自動車税_月数: 10", text)
-        Assert.Contains("税金_自賠責保険_月数: 25", text)
+        Assert.Contains("税金_自賠責保険_月数: 24", text)
         Assert.Contains("税金_自賠責_月数説明: " & Environment.NewLine, text)
         Assert.Contains("顧客名: 山田 太郎", text)
     End Sub
@@ -33,6 +33,14 @@ Public Class PreviewTests
         Assert.Contains("E_MAIL_First: " & Environment.NewLine, text)
         Assert.Contains("E_MAIL_Second: ", text)
         Assert.Contains("新帳票: 1", text)
+    End Sub
+
+    <Fact>
+    Public Sub WarrantyWithoutTaxCategoryShowsTaxExcludedAmount()
+        Dim session As New User("PDF", "E", User.Order("<諸費用_販売価格_課税区分>1</諸費用_販売価格_課税区分>", ""))
+        Dim text As String = Shown(session.Run())
+        Assert.Empty(session.Messages)
+        Assert.Contains("販売諸費用金額13: 20000", text)
     End Sub
 
     <Fact>

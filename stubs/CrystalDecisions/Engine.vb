@@ -38,6 +38,12 @@ Namespace CrystalReports.Engine
             data = dataSet
         End Sub
 
+        ''' <summary>Releases the loaded layout and data.</summary>
+        Public Sub Close()
+            DataDefinition.FormulaFields.Clear()
+            data = Nothing
+        End Sub
+
         Friend Function Render() As List(Of String)
             Dim lines As New List(Of String) From {layoutName}
             For Each field As KeyValuePair(Of String, FormulaFieldDefinition) In DataDefinition.FormulaFields
