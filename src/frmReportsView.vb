@@ -147,7 +147,7 @@ Public Class frmReportsView
         End If
         ' Passes the dataset, not the viewer's report, so printing reloads the print layout, which
         ' can differ from the preview layout.
-        XXX_Print(Me.oDataSet, Me, clsReportViewMain.strPrinterName)
+        PrintReport(Me.oDataSet, Me, clsReportViewMain.strPrinterName)
         ' Returns OK to the caller whether or not the print dialog was confirmed.
         DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()
@@ -289,7 +289,7 @@ Public Class frmReportsView
     ''' Builds its own report from the print layout. dsData is late-bound and must expose Tables
     ''' like a DataSet.
     ''' </summary>
-    Public Shared Sub XXX_Print(ByVal dsData As Object, ByVal frmParent As Form, Optional ByVal strPrinterName As String = "")
+    Public Shared Sub PrintReport(ByVal dsData As Object, ByVal frmParent As Form, Optional ByVal strPrinterName As String = "")
         ' A separate form instance gives access to the private LoadReport.
         Dim frmPrint As New frmReportsView
         Dim rpt As New ReportDocument
