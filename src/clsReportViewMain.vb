@@ -18,9 +18,7 @@ Public Class clsReportViewMain
         strReportType = System.Configuration.ConfigurationSettings.AppSettings("ReportType")
 
         Dim argsv() As String
-        Dim sDir As String
         argsv = System.Environment.GetCommandLineArgs()
-        sDir = ""
         Try
             If argsv.Length > 1 Then
                 ' An argument that isn't an existing file is ignored without a message.
@@ -45,7 +43,7 @@ Public Class clsReportViewMain
             ' the config file.
             setAppSetting()
             Dim frmReportsView As New frmReportsView()
-            Dim drMsgBox As DialogResult = frmReportsView.ShowDialog()
+            frmReportsView.ShowDialog()
             frmReportsView.Dispose()
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -58,8 +56,7 @@ Public Class clsReportViewMain
         Try
             Dim objAssembly As Assembly = Assembly.GetExecutingAssembly()
             Dim sPath As String = objAssembly.Location
-            Dim sFilePath As String = sPath
-            sFilePath = Path.GetDirectoryName(sPath)
+            Dim sFilePath As String = Path.GetDirectoryName(sPath)
             ' The config name is fixed. If the executable is renamed, loading fails and only a
             ' message is shown.
             Dim file As New System.IO.FileInfo(sFilePath + "\ReportView.exe.config")

@@ -41,7 +41,6 @@ Public Class frmReportsView
 
     Private Sub frmReportsView_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-        Dim strErrMsg As String = ""
         Dim frm As New frmSetting
         Try
 
@@ -293,13 +292,11 @@ Public Class frmReportsView
         ' A separate form instance gives access to the private LoadReport.
         Dim frmPrint As New frmReportsView
         Dim rpt As New ReportDocument
-        Dim ltStart, ltEnd, intCopys As Integer
+        Dim intCopys As Integer
         Dim strReportPath As String
         Dim strReportDir As String
         Dim customLogic As CustomLogic
 
-        ltStart = 0
-        ltEnd = 0
         intCopys = 1
 
         Try
@@ -371,7 +368,7 @@ Public Class frmReportsView
                 'paperSettingsの設定
                 rpt.PrintOptions.PaperSource = GetPaperSourceKind(printerSetting.PrinterName)
                 'print
-                rpt.PrintToPrinter(CInt(printerSetting.Copies), False, printerSetting.FromPage, printerSetting.ToPage)
+                rpt.PrintToPrinter(printerSetting.Copies, False, printerSetting.FromPage, printerSetting.ToPage)
 
                 printerSetting = Nothing
             End If
