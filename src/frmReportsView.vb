@@ -48,7 +48,7 @@ Public Class frmReportsView
 
             '設定ファイルの読込チェック
             If clsReportViewMain.strExpertReportPath = "" Then
-                MsgBox("設定ファイルのレポートフォルダ（ExpertReportPath）を設定してください。", 16, "設定")
+                MsgBox("設定ファイルのレポートフォルダ（ExpertReportPath）を設定してください。", MsgBoxStyle.Critical, "設定")
                 Me.Close()
                 Exit Sub
             End If
