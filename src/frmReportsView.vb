@@ -166,7 +166,7 @@ Public Class frmReportsView
     ''' </summary>
     ''' <param name="dsData">プレビューするデータ</param>
     ''' <remarks>
-    ''' 名前空間「Comomon」の共通モジュール「DataMgr」にあった処理をコピー
+    ''' 名前空間「Common」の共通モジュール「DataMgr」にあった処理をコピー
     ''' </remarks>
     Private Sub LoadPreview(ByVal dsData As System.Data.DataSet)
         Dim strReportPath As String
@@ -292,12 +292,12 @@ Public Class frmReportsView
         ' A separate form instance gives access to the private LoadReport.
         Dim frmPrint As New frmReportsView
         Dim rpt As New ReportDocument
-        Dim intCopys As Integer
+        Dim intCopies As Integer
         Dim strReportPath As String
         Dim strReportDir As String
         Dim customLogic As CustomLogic
 
-        intCopys = 1
+        intCopies = 1
 
         Try
 
@@ -327,7 +327,7 @@ Public Class frmReportsView
 
             '印刷部数の取得（開始ページはページ設定で対応のため未設定）
             If IsNumeric(dsData.Tables(XML_BASE_COMMON).Rows(0).Item(XML_ELEMENT_PRINT_COUNT)) Then
-                intCopys = dsData.Tables(XML_BASE_COMMON).Rows(0).Item(XML_ELEMENT_PRINT_COUNT)
+                intCopies = dsData.Tables(XML_BASE_COMMON).Rows(0).Item(XML_ELEMENT_PRINT_COUNT)
             End If
 
             Dim dlgPrint As New Windows.Forms.PrintDialog
@@ -343,7 +343,7 @@ Public Class frmReportsView
                 .AllowPrintToFile = False
                 .AllowSelection = True
                 .AllowSomePages = True
-                .PrinterSettings.Copies = intCopys
+                .PrinterSettings.Copies = intCopies
                 ' PrintDialog does not edit margins, so these values reach the report unchanged
                 ' below.
                 .PrinterSettings.DefaultPageSettings.Margins.Bottom = 300
@@ -394,10 +394,10 @@ Public Class frmReportsView
     Public Shared Function GetPaperSourceKind(ByVal sPrinterName As String) As Integer
         Dim oDoc As New System.Drawing.Printing.PrintDocument
         oDoc.PrinterSettings.PrinterName = sPrinterName
-        Dim oPageSetteing As PageSettings = oDoc.PrinterSettings.DefaultPageSettings
+        Dim oPageSetting As PageSettings = oDoc.PrinterSettings.DefaultPageSettings
 
         ' Reads the named printer's default page settings, not the settings chosen in the dialog.
-        Return CInt(oPageSetteing.PaperSource.Kind)
+        Return CInt(oPageSetting.PaperSource.Kind)
     End Function
 
     ''' <summary>

@@ -79,17 +79,17 @@ Public Class frmSetting
     ''' </summary>
     Private ReadOnly Property YoushiType() As String
         Get
-            Dim strYosiType As String = ""
+            Dim strYoushiType As String = ""
             If rdoReportTypeE.Checked = True Then
-                strYosiType = "E"
+                strYoushiType = "E"
             ElseIf rdoReportTypeR.Checked Then
-                strYosiType = "R"
+                strYoushiType = "R"
             ElseIf rdoReportTypeEJ4.Checked Then
-                strYosiType = "EJ4"
+                strYoushiType = "EJ4"
             ElseIf rdoReportTypeEJ6.Checked Then
-                strYosiType = "EJ6"
+                strYoushiType = "EJ6"
             End If
-            Return strYosiType
+            Return strYoushiType
         End Get
     End Property
 
